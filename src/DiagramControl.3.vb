@@ -136,13 +136,13 @@ Partial Public Class DiagramControl
         Dim ls As MindFusion.Diagramming.LinkStyle = LinkStyle.Bezier
         Dim segsCount As Short = 1
 
-        ' Combo order is Bezier, Polyline, Cascading. Any other index keeps Bezier with one
-        ' segment. Cascading links get 3 segments.
+        ' Combo order is Polyline, Bezier, Perpendicular (Cascading). Any other index keeps Bezier
+        ' with one segment. Cascading links get 3 segments.
         Select Case _connectorTypeCombo.SelectedIndex
             Case 0
-                ls = LinkStyle.Bezier
-            Case 1
                 ls = LinkStyle.Polyline
+            Case 1
+                ls = LinkStyle.Bezier
             Case 2
                 ls = LinkStyle.Cascading
                 segsCount = 3
@@ -163,8 +163,9 @@ Partial Public Class DiagramControl
         'Declare Variables
         Dim strAppPath As String
         ' Returns the folder of the executing assembly with a trailing backslash. For example,
-        ' "C:\App\bin\x.dll" gives "C:\App\bin\". A location with no backslash gives just "\".
-        Dim strExecutable As String = System.Reflection.Assembly.GetExecutingAssembly.Location
+        ' "C:\App\bin\x.dll" gives "C:\App\bin\"; slashes count as backslashes, so "/app/x.dll"
+        ' gives "\app\".
+        Dim strExecutable As String = System.Reflection.Assembly.GetExecutingAssembly.Location.Replace("/", "\")
         Dim intDelimiterPos As Integer
         Dim intLastDelimiterPos As Integer
 
@@ -506,7 +507,7 @@ Partial Public Class DiagramControl
         Dim rH As Integer = CInt(Diagram1.BackgroundImage.Height / 3.79)
 
         xi = Diagram1.CreateImage(New System.Drawing.Rectangle(1, 1, rW, rH), 100)
-        aus = UCase(TempFilePath & "Architekturfile.jpg")
+        aus = TempFilePath & "Architekturfile.jpg"
 
         xi.Save(aus, System.Drawing.Imaging.ImageFormat.Jpeg)
         ' The JPEG must be written before Save_ImageFile reads it back from the same path.

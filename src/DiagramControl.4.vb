@@ -476,12 +476,11 @@ Partial Public Class DiagramControl
         img = Me.Diagram1.CreateImage(New System.Drawing.Rectangle(1, 1, ic_wd, ic_ht), 100)
         If Me.SaveFileDialog1.FileName <> "" Then
             ' The extension is matched anywhere in the uppercased path, and the file is saved
-            ' under that uppercased path. A name containing none of BMP, JPG or PNG writes
-            ' nothing.
+            ' under the chosen path. A name containing none of BMP, JPG or PNG writes nothing.
             Dim myStr As String = UCase(SaveFileDialog1.FileName)
-            If myStr.Contains(".BMP") Then img.Save(myStr, System.Drawing.Imaging.ImageFormat.Bmp)
-            If myStr.Contains(".JPG") Then img.Save(myStr, System.Drawing.Imaging.ImageFormat.Jpeg)
-            If myStr.Contains(".PNG") Then img.Save(myStr, System.Drawing.Imaging.ImageFormat.Png)
+            If myStr.Contains(".BMP") Then img.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Bmp)
+            If myStr.Contains(".JPG") Then img.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
+            If myStr.Contains(".PNG") Then img.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Png)
         End If
     End Sub
 

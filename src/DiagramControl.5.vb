@@ -381,7 +381,7 @@ Partial Public Class DiagramControl
     Private Sub RechtsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RechtsToolStripMenuItem.Click
         Try
             Dim nx As Integer
-            nx = Diagram1.Selection.Nodes(Diagram1.Selection.Nodes.Count - 1).Bounds.Left + Diagram1.Selection.Nodes(0).Bounds.Width
+            nx = Diagram1.Selection.Nodes(Diagram1.Selection.Nodes.Count - 1).Bounds.Left + Diagram1.Selection.Nodes(Diagram1.Selection.Nodes.Count - 1).Bounds.Width
             For Each n As ShapeNode In Diagram1.Selection.Nodes
                 n.Move(nx - n.Bounds.Width, n.Bounds.Top)
             Next
@@ -392,7 +392,7 @@ Partial Public Class DiagramControl
     Private Sub UntenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UntenToolStripMenuItem.Click
         Try
             Dim ny As Integer
-            ny = Diagram1.Selection.Nodes(Diagram1.Selection.Nodes.Count - 1).Bounds.Top + Diagram1.Selection.Nodes(0).Bounds.Height
+            ny = Diagram1.Selection.Nodes(Diagram1.Selection.Nodes.Count - 1).Bounds.Top + Diagram1.Selection.Nodes(Diagram1.Selection.Nodes.Count - 1).Bounds.Height
             For Each n As ShapeNode In Diagram1.Selection.Nodes
                 n.Move(n.Bounds.Left, ny - n.Bounds.Height)
 

@@ -53,7 +53,7 @@ Public Class IconHelper
                     If drIcon("Icon") <> "" Then
                         ' The Icon column holds a file name relative to the Icons folder.
                         strIcon = ApplicationPath() & "Icons\" & drIcon("Icon")
-                        bmpIcon = New Bitmap(strIcon)
+                        bmpIcon = New Bitmap(IO.File.OpenRead(strIcon))
                         imglst.Images.Add(bmpIcon)
                         ndIconp0.ImageIndex = imglst.Images.Count - 1
                         ndIconp0.SelectedImageIndex = imglst.Images.Count - 1
@@ -69,7 +69,7 @@ Public Class IconHelper
                     ndIconp1 = ndIconp0.Nodes.Add(drIcon("Bezeichnung"))
                     If drIcon("Icon") <> "" Then
                         strIcon = ApplicationPath() & "Icons\" & drIcon("Icon")
-                        bmpIcon = New Bitmap(strIcon)
+                        bmpIcon = New Bitmap(IO.File.OpenRead(strIcon))
                         imglst.Images.Add(bmpIcon)
                         ndIconp1.ImageIndex = imglst.Images.Count - 1
                         ndIconp1.SelectedImageIndex = imglst.Images.Count - 1
@@ -82,7 +82,7 @@ Public Class IconHelper
                     ndIconp1 = ndIconp0.Nodes.Add(drIcon("Bezeichnung"))
                     If drIcon("Icon") <> "" Then
                         strIcon = ApplicationPath() & "Icons\" & drIcon("Icon")
-                        bmpIcon = New Bitmap(strIcon)
+                        bmpIcon = New Bitmap(IO.File.OpenRead(strIcon))
                         imglst.Images.Add(bmpIcon)
                         ndIconp1.ImageIndex = imglst.Images.Count - 1
                         ndIconp1.SelectedImageIndex = imglst.Images.Count - 1
@@ -97,7 +97,7 @@ Public Class IconHelper
                         strIcon = ApplicationPath() & "Icons\" & drIcon("Icon")
                         ' Here a failing bitmap only shows a message, and the loop goes on.
                         Try
-                            bmpIcon = New Bitmap(strIcon)
+                            bmpIcon = New Bitmap(IO.File.OpenRead(strIcon))
                             imglst.Images.Add(bmpIcon)
                             ndIconp2.ImageIndex = imglst.Images.Count - 1
                             ndIconp2.SelectedImageIndex = imglst.Images.Count - 1
@@ -128,7 +128,7 @@ Public Class IconHelper
 
         Dim bmp As Bitmap
         ' The Bitmap keeps the file open until it is disposed.
-        bmp = New Bitmap(ApplicationPath() & "Icons\Background_Images\" & imagename)
+        bmp = New Bitmap(IO.File.OpenRead(ApplicationPath() & "Icons\Background_Images\" & imagename))
         Return bmp
 
     End Function

@@ -29,10 +29,10 @@ Partial Class frmColorDialog
         Me.grpFlaeche = New System.Windows.Forms.GroupBox
         Me.Label1 = New System.Windows.Forms.Label
         Me.Panel1 = New System.Windows.Forms.Panel
-        Me.ColorPicker1 = New DiagramControl.LaMarvin.Windows.Forms.ColorPicker
-        Me.ColorPicker2 = New DiagramControl.LaMarvin.Windows.Forms.ColorPicker
+        Me.ColorPicker1 = New Global.DiagramControl.LaMarvin.Windows.Forms.ColorPicker
+        Me.ColorPicker2 = New Global.DiagramControl.LaMarvin.Windows.Forms.ColorPicker
         Me.GroupBox1 = New System.Windows.Forms.GroupBox
-        Me.ColorPicker3 = New DiagramControl.LaMarvin.Windows.Forms.ColorPicker
+        Me.ColorPicker3 = New Global.DiagramControl.LaMarvin.Windows.Forms.ColorPicker
         Me.Label2 = New System.Windows.Forms.Label
         Me.Panel2 = New System.Windows.Forms.Panel
         Me.btnOK = New System.Windows.Forms.Button
@@ -45,7 +45,7 @@ Partial Class frmColorDialog
         Me.Label5 = New System.Windows.Forms.Label
         Me.Label4 = New System.Windows.Forms.Label
         Me.ComboBox2 = New System.Windows.Forms.ComboBox
-        Me.ColorPicker4 = New DiagramControl.LaMarvin.Windows.Forms.ColorPicker
+        Me.ColorPicker4 = New Global.DiagramControl.LaMarvin.Windows.Forms.ColorPicker
         Me.rbdouble = New System.Windows.Forms.RadioButton
         Me.rbsingle = New System.Windows.Forms.RadioButton
         Me.grpFlaeche.SuspendLayout()
@@ -314,15 +314,15 @@ Partial Class frmColorDialog
 
     End Sub
     Friend WithEvents ColorDialog1 As System.Windows.Forms.ColorDialog
-    Friend WithEvents ColorPicker1 As DiagramControl.LaMarvin.Windows.Forms.ColorPicker
-    Friend WithEvents ColorPicker2 As DiagramControl.LaMarvin.Windows.Forms.ColorPicker
+    Friend WithEvents ColorPicker1 As Global.DiagramControl.LaMarvin.Windows.Forms.ColorPicker
+    Friend WithEvents ColorPicker2 As Global.DiagramControl.LaMarvin.Windows.Forms.ColorPicker
     Friend WithEvents cboxShadow As System.Windows.Forms.CheckBox
     Friend WithEvents cboxGradient As System.Windows.Forms.CheckBox
     Friend WithEvents grpFlaeche As System.Windows.Forms.GroupBox
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
-    Friend WithEvents ColorPicker3 As DiagramControl.LaMarvin.Windows.Forms.ColorPicker
+    Friend WithEvents ColorPicker3 As Global.DiagramControl.LaMarvin.Windows.Forms.ColorPicker
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents btnOK As System.Windows.Forms.Button
@@ -334,7 +334,7 @@ Partial Class frmColorDialog
     Friend WithEvents rbdouble As System.Windows.Forms.RadioButton
     Friend WithEvents rbsingle As System.Windows.Forms.RadioButton
     Friend WithEvents ComboBox2 As System.Windows.Forms.ComboBox
-    Friend WithEvents ColorPicker4 As DiagramControl.LaMarvin.Windows.Forms.ColorPicker
+    Friend WithEvents ColorPicker4 As Global.DiagramControl.LaMarvin.Windows.Forms.ColorPicker
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label6 As System.Windows.Forms.Label
