@@ -33,13 +33,13 @@ Friend Module TestHost
     End Sub
 
     ''' <summary>Runs answer on the next modal form of type T once it is shown.</summary>
-    Function Answer(Of T As Form)(ByVal answer As Action(Of T)) As Timer
+    Function Answer(Of T As Form)(ByVal handler As Action(Of T)) As Timer
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms
                                        If TypeOf f Is T AndAlso f.Modal AndAlso f.Visible Then
                                            timer.Stop()
-                                           answer(DirectCast(f, T))
+                                           handler(DirectCast(f, T))
                                            Exit For
                                        End If
                                    Next
@@ -78,7 +78,7 @@ Friend Module TestHost
         Dim p As Point = ctl.DiagramView1.DocToClient(New PointF(x, y))
         Raise(ctl.DiagramView1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, clicks, p.X, p.Y, 0))
         Raise(ctl.DiagramView1, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, clicks, p.X, p.Y, 0))
-        If clicks = 2 Then Raise(ctl.DiagramView1, "OnDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, p.X, p.Y, 0))
+        If clicks = 2 Then Raise(ctl.DiagramView1, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, p.X, p.Y, 0))
     End Sub
 
     ''' <summary>A mouse drag with the left button from one document point to another.</summary>
@@ -89,6 +89,13 @@ Friend Module TestHost
         Raise(ctl.DiagramView1, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, (p1.X + p2.X) \ 2, (p1.Y + p2.Y) \ 2, 0))
         Raise(ctl.DiagramView1, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, p2.X, p2.Y, 0))
         Raise(ctl.DiagramView1, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, p2.X, p2.Y, 0))
+    End Sub
+
+    ''' <summary>Holds Shift down or lets it go, in the window system's record of the keyboard.</summary>
+    Sub Shift(ByVal down As Boolean)
+        Dim keyboard = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Dim table As Byte() = keyboard.GetType().GetField("key_state_table", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(keyboard)
+        table(Keys.ShiftKey) = If(down, &H80, 0)
     End Sub
 
     Sub Key(ByVal ctl As DiagramControl.DiagramControl, ByVal keys As Keys)

@@ -1,157 +1,99 @@
 ' Stand-in for MindFusion.Diagramming (namespace MindFusion.Drawing), written from the
-' DiagramControl's calls: the brushes, the pen and the image alignment its items use.
+' DiagramControl's calls: the brushes, the pen and the image alignment of diagram items.
 
 Namespace MindFusion.Drawing
 
-    ''' <summary>
-    ''' A fill: of a node, of a link's arrowheads or of the diagram's background.
-    ''' </summary>
+    ''' <summary>A fill: of a node, of a link's arrowheads, of the background.</summary>
     Public MustInherit Class Brush
 
-        ''' <summary>A GDI+ brush for filling <paramref name="bounds"/>; the caller disposes it.</summary>
-        Friend MustOverride Function CreateGdiBrush(ByVal bounds As RectangleF) As System.Drawing.Brush
+        ''' <summary>A GDI+ brush over <paramref name="bounds"/>; the caller disposes it.</summary>
+        Friend MustOverride Function CreateGdiBrush(bounds As RectangleF) As System.Drawing.Brush
 
-        ''' <summary>The one colour that stands for the brush, e.g. as a pen's colour.</summary>
-        Friend MustOverride ReadOnly Property MainColor() As Color
+        ''' <summary>The one colour that stands for the brush, e.g. as a pen's Color.</summary>
+        Friend MustOverride ReadOnly Property MainColor As Color
 
     End Class
 
-    ''' <summary>A fill of one colour.</summary>
     Public Class SolidBrush
         Inherits Brush
 
-        Private _color As Color
-
-        Public Sub New(ByVal color As Color)
-            _color = color
+        Public Sub New(color As Color)
+            Me.Color = color
         End Sub
 
-        Public Property Color() As Color
-            Get
-                Return _color
-            End Get
-            Set(ByVal value As Color)
-                _color = value
-            End Set
-        End Property
+        Public Property Color As Color
 
-        Friend Overrides Function CreateGdiBrush(ByVal bounds As RectangleF) As System.Drawing.Brush
-            Return New System.Drawing.SolidBrush(_color)
+        Friend Overrides Function CreateGdiBrush(bounds As RectangleF) As System.Drawing.Brush
+            Return New System.Drawing.SolidBrush(Color)
         End Function
 
-        Friend Overrides ReadOnly Property MainColor() As Color
+        Friend Overrides ReadOnly Property MainColor As Color
             Get
-                Return _color
+                Return Color
             End Get
         End Property
 
     End Class
 
-    ''' <summary>A fill that blends from one colour to another at an angle (degrees).</summary>
+    ''' <summary>A blend from the first colour to the second at an angle in degrees.</summary>
     Public Class LinearGradientBrush
         Inherits Brush
 
-        Private _colors As Color()
-        Private _angle As Single
-
-        Public Sub New(ByVal color1 As Color, ByVal color2 As Color, ByVal angle As Single)
-            _colors = New Color() {color1, color2}
-            _angle = angle
+        Public Sub New(color1 As Color, color2 As Color, angle As Single)
+            LinearColors = {color1, color2}
+            Me.Angle = angle
         End Sub
 
-        ''' <summary>The two colours, start first.</summary>
-        Public Property LinearColors() As Color()
-            Get
-                Return CType(_colors.Clone(), Color())
-            End Get
-            Set(ByVal value As Color())
-                If value Is Nothing OrElse value.Length < 2 Then Throw New ArgumentException("Two colours are needed.")
-                _colors = New Color() {value(0), value(1)}
-            End Set
-        End Property
+        Public Property LinearColors As Color()
 
-        Public Property Angle() As Single
-            Get
-                Return _angle
-            End Get
-            Set(ByVal value As Single)
-                _angle = value
-            End Set
-        End Property
+        Public Property Angle As Single
 
-        Friend Overrides Function CreateGdiBrush(ByVal bounds As RectangleF) As System.Drawing.Brush
+        Friend Overrides Function CreateGdiBrush(bounds As RectangleF) As System.Drawing.Brush
             ' GDI+ refuses a gradient over an empty rectangle.
-            If bounds.Width <= 0 OrElse bounds.Height <= 0 Then Return New System.Drawing.SolidBrush(_colors(0))
-            Return New System.Drawing.Drawing2D.LinearGradientBrush(bounds, _colors(0), _colors(1), _angle)
+            If bounds.Width <= 0 OrElse bounds.Height <= 0 Then Return New System.Drawing.SolidBrush(LinearColors(0))
+            Return New System.Drawing.Drawing2D.LinearGradientBrush(bounds, LinearColors(0), LinearColors(1), Angle)
         End Function
 
-        Friend Overrides ReadOnly Property MainColor() As Color
+        Friend Overrides ReadOnly Property MainColor As Color
             Get
-                Return _colors(0)
+                Return LinearColors(0)
             End Get
         End Property
 
     End Class
 
-    ''' <summary>
-    ''' An outline: a brush and a width in document units (0 draws one pixel wide).
-    ''' </summary>
+    ''' <summary>An outline: a brush and a width in document units (0 is one pixel wide).</summary>
     Public Class Pen
 
-        Private _brush As Brush
-        Private _width As Single
-
-        Public Sub New(ByVal brush As Brush, ByVal width As Single)
-            _brush = brush
-            _width = width
+        Public Sub New(brush As Brush, width As Single)
+            Me.Brush = brush
+            Me.Width = width
         End Sub
 
-        Friend Sub New(ByVal color As Color, ByVal width As Single)
+        Friend Sub New(color As Color, width As Single)
             Me.New(New SolidBrush(color), width)
         End Sub
 
-        Public Property Brush() As Brush
-            Get
-                Return _brush
-            End Get
-            Set(ByVal value As Brush)
-                _brush = value
-            End Set
-        End Property
+        Public Property Brush As Brush
 
-        Public Property Width() As Single
-            Get
-                Return _width
-            End Get
-            Set(ByVal value As Single)
-                _width = value
-            End Set
-        End Property
+        Public Property Width As Single
 
-        ''' <summary>The colour of the pen's brush (black without a brush).</summary>
-        Public ReadOnly Property Color() As Color
+        Public ReadOnly Property Color As Color
             Get
-                If _brush Is Nothing Then Return Color.Black
-                Return _brush.MainColor
+                Return If(Brush Is Nothing, Color.Black, Brush.MainColor)
             End Get
         End Property
 
-        ''' <summary>
-        ''' A GDI+ pen for a drawing scaled by <paramref name="pixelsPerUnit"/>; it is at least one
-        ''' pixel wide. The caller disposes it.
-        ''' </summary>
-        Friend Function CreateGdiPen(ByVal pixelsPerUnit As Single) As System.Drawing.Pen
-            Dim w As Single = Math.Max(_width, 1.0F / pixelsPerUnit)
-            Return New System.Drawing.Pen(Me.Color, w)
+        ''' <summary>A GDI+ pen, at least one pixel wide at <paramref name="pixelsPerUnit"/>; the caller disposes it.</summary>
+        Friend Function CreateGdiPen(pixelsPerUnit As Single) As System.Drawing.Pen
+            Return New System.Drawing.Pen(Color, Math.Max(Width, 1 / pixelsPerUnit))
         End Function
 
     End Class
 
-    ''' <summary>Where a node's image goes within the node.</summary>
+    ''' <summary>Where a node's image goes: Fit keeps its proportions, Stretch fills the node.</summary>
     Public Enum ImageAlign
-        ''' <summary>As large as fits, keeping its proportions, centred.</summary>
         Fit
-        ''' <summary>Stretched over the whole node.</summary>
         Stretch
         Center
         TopLeft
