@@ -49,7 +49,6 @@ Public Class EditTests
         Assert.Equal(Color.White.ToArgb(), CType(node.Brush, SolidBrush).Color.ToArgb())
         Assert.True(ctl.Diagram1.Dirty)
         ' The band at the bottom of the node is drawn.
-        ctl.Diagram1.CreateImage(New Rectangle(0, 0, 200, 100), 100).Save("/tmp/probe.png")
         Assert.True(Pixel(node.Bounds.X + node.Bounds.Width / 2, node.Bounds.Y + node.Bounds.Height * 0.71F).GetBrightness() < 0.5)
         Assert.Equal(New Guid(tag.Guid).ToString(), tag.Guid)
     End Sub

@@ -263,8 +263,8 @@ Namespace MindFusion.Diagramming
             OnItemChanged()
         End Sub
 
-        Friend Sub OnItemChanged()
-            Dirty = True
+        Friend Sub OnItemChanged(Optional dirties As Boolean = True)
+            Dirty = Dirty OrElse dirties
             RaiseEvent Repaint(Me, EventArgs.Empty)
         End Sub
 
@@ -317,7 +317,7 @@ Namespace MindFusion.Diagramming
 
         ''' <summary>Replaces the items by those of the file; the background stays.</summary>
         Public Sub LoadFromFile(fileName As String)
-            Dim root As XElement = DiagramXml.CheckRoot(XElement.Load(fileName))
+            Dim root As XElement = DiagramXml.CheckRoot(DiagramXml.Load(fileName))
             ClearAll()
             DiagramXml.Read(Me, root, 0, 0)
             OnItemChanged()

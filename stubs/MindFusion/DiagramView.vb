@@ -125,9 +125,10 @@ Namespace MindFusion.Diagramming.WinForms
                 Dim scrolled As New Size(CInt(Math.Ceiling(extent.Right * PixelScale)), CInt(Math.Ceiling(extent.Bottom * PixelScale)))
                 If AutoScrollMinSize <> scrolled Then AutoScrollMinSize = scrolled
                 For Each node As ControlNode In _diagram.Nodes.OfType(Of ControlNode)().Where(Function(n) n.Control IsNot Nothing)
-                    Dim r As Rectangle = Rectangle.FromLTRB(DocToClient(node.Bounds.Location).X, DocToClient(node.Bounds.Location).Y,
-                        DocToClient(New PointF(node.Bounds.Right, node.Bounds.Bottom)).X, DocToClient(New PointF(node.Bounds.Right, node.Bounds.Bottom)).Y)
-                    r.Inflate(-ControlInset, -ControlInset)
+                    Dim topLeft As Point = DocToClient(node.Bounds.Location)
+                    Dim bottomRight As Point = DocToClient(New PointF(node.Bounds.Right, node.Bounds.Bottom))
+                    Dim r As Rectangle = Rectangle.FromLTRB(topLeft.X + ControlInset, topLeft.Y + ControlInset,
+                                                            bottomRight.X - ControlInset, bottomRight.Y - ControlInset)
                     If node.Control.Parent IsNot Me Then Controls.Add(node.Control)
                     If node.Control.Bounds <> r Then node.Control.Bounds = r
                     node.Control.Visible = node.Visible

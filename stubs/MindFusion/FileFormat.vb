@@ -34,13 +34,8 @@ Namespace MindFusion.Diagramming
             End Get
         End Property
 
-        ''' <summary>A path with Windows separators that is not found is looked for in the program's folder.</summary>
         Public Sub LoadFromXml(fileName As String)
-            If Not IO.File.Exists(fileName) Then
-                Dim local As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, fileName.Substring(fileName.LastIndexOfAny({"\"c, "/"c}) + 1))
-                If IO.File.Exists(local) Then fileName = local
-            End If
-            _shapes = XElement.Load(fileName).Elements("Shape").Select(AddressOf DiagramXml.ReadShape).ToArray()
+            _shapes = DiagramXml.Load(fileName).Elements("Shape").Select(AddressOf DiagramXml.ReadShape).ToArray()
         End Sub
 
     End Class
@@ -49,6 +44,13 @@ Namespace MindFusion.Diagramming
 
         Private Sub New()
         End Sub
+
+        ''' <summary>Read through a FileStream, so that Mono's IOMAP also maps a path with backslashes.</summary>
+        Friend Shared Function Load(fileName As String) As XElement
+            Using stream As IO.Stream = IO.File.OpenRead(fileName)
+                Return XElement.Load(stream)
+            End Using
+        End Function
 
         Friend Shared Function CheckRoot(root As XElement) As XElement
             If root.Name.LocalName <> "Diagram" Then Throw New FormatException("Not a diagram of this library.")

@@ -146,7 +146,7 @@ Namespace MindFusion.Diagramming
 
     ''' <summary>
     ''' The look of a ShapeNode: an outline, filled and framed; decorations drawn over the fill; an
-    ''' optional text area (the text's rectangle is around it, else the whole node).
+    ''' optional text area, drawn as well, around which the text goes (else in the whole node).
     ''' </summary>
     <Serializable()>
     Public Class Shape
@@ -193,8 +193,9 @@ Namespace MindFusion.Diagramming
             Return path
         End Function
 
+        ''' <summary>The decorations and the strokes of the text area.</summary>
         Friend Function CreateDecorationPath(bounds As RectangleF) As GraphicsPath
-            Return CreatePath(Decorations, bounds)
+            Return CreatePath(Decorations.Concat(If(TextArea, {})).ToArray(), bounds)
         End Function
 
         Friend Function GetTextBounds(bounds As RectangleF) As RectangleF
@@ -221,8 +222,8 @@ Namespace MindFusion.Diagramming
     End Class
 
     ''' <summary>
-    ''' What nodes and links share. Setting a property that is drawn marks the diagram Dirty and
-    ''' repaints its views.
+    ''' What nodes and links share. Changing a property that is drawn repaints the diagram's views
+    ''' and marks it Dirty (the enabled handles excepted).
     ''' </summary>
     Public MustInherit Class DiagramItem
 
@@ -345,9 +346,11 @@ Namespace MindFusion.Diagramming
             If IsInDiagram Then Owner.ChangeZOrder(Me, False)
         End Sub
 
-        Protected Sub SetValue(Of T)(ByRef field As T, value As T)
+        ''' <summary>Stores a new value; the diagram repaints and, unless told otherwise, turns Dirty.</summary>
+        Protected Sub SetValue(Of T)(ByRef field As T, value As T, Optional dirties As Boolean = True)
+            If EqualityComparer(Of T).Default.Equals(field, value) Then Return
             field = value
-            If IsInDiagram Then Owner.OnItemChanged()
+            If IsInDiagram Then Owner.OnItemChanged(dirties)
         End Sub
 
         ''' <summary>Whether <paramref name="point"/> (document units) is on the item.</summary>
@@ -402,7 +405,7 @@ Namespace MindFusion.Diagramming
                 Return _enabledHandles
             End Get
             Set(value As AdjustmentHandles)
-                SetValue(_enabledHandles, value)
+                SetValue(_enabledHandles, value, dirties:=False)
             End Set
         End Property
 
