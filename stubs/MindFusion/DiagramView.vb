@@ -74,7 +74,7 @@ Namespace MindFusion.Diagramming.WinForms
         End Property
 
         ''' <summary>Percent; at 100 the document shows at its size at 96 dpi.</summary>
-        Public Property ZoomFactor As Single
+        Friend Property ZoomFactor As Single
             Get
                 Return _zoomFactor
             End Get
