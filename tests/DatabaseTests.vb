@@ -57,6 +57,9 @@ Public Class DatabaseTests
         tag.Appl.Rows.Add(Nothing, "Shop", "Webshop")
         tag.Virt.Rows.Add(Nothing, "VM1", "Host A")
         tag.SST.Rows.Add(Nothing, "FTP", "Export", "Datei")
+        ' A shape without object data is saved in the diagram file only.
+        ctl.ToolStripButton5.PerformClick()
+        TestHost.Drag(ctl, 80, 30, 100, 45)
         ctl.ToolStripButton1.PerformClick()
         TestHost.Close(ctl)
 
@@ -71,7 +74,9 @@ Public Class DatabaseTests
             Assert.False(ctl.ToolStripButton5.Checked)
             Assert.False(ctl.Diagram1.Dirty)
 
-            Assert.Equal(New String() {"SQL Server"}, Texts(ctl))
+            Assert.Equal(2, ctl.Diagram1.Nodes.Count)
+            Assert.Null(ctl.Diagram1.Nodes(1).Tag)
+            Assert.Equal("SQL Server", CType(ctl.Diagram1.Nodes(0), ShapeNode).Text)
             Dim loaded As ShapeTagData = ctl.Diagram1.Nodes(0).Tag
             Assert.Equal(tag.Guid, loaded.Guid)
             Assert.Equal(tag.Guid, ctl.Diagram1.Nodes(0).HyperLink)
