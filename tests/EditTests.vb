@@ -20,6 +20,14 @@ Public Class EditTests
         TestHost.Click(ctl, node.Bounds.X + 3, node.Bounds.Y + 3, clicks)
     End Sub
 
+    ''' <summary>A click on the first node and a Shift-click on the second.</summary>
+    Private Sub SelectBoth(ByVal first As DiagramNode, ByVal second As DiagramNode)
+        ClickOn(first)
+        TestHost.Shift(True)
+        ClickOn(second)
+        TestHost.Shift(False)
+    End Sub
+
     ''' <summary>A shape without object data, drawn in Shapes mode.</summary>
     Private Function DrawShape(ByVal x As Single, ByVal y As Single) As ShapeNode
         ctl.ToolStripButton5.PerformClick()
@@ -131,10 +139,7 @@ Public Class EditTests
     Public Sub DarstellungGivesAllSelectedObjectsTheBrushAndShadow()
         Dim first = Place("Webserver", 20)
         Dim second = Place("Oracle", 60)
-        ClickOn(first)
-        TestHost.Shift(True)
-        ClickOn(second)
-        TestHost.Shift(False)
+        SelectBoth(first, second)
         Assert.Equal(2, ctl.Diagram1.Selection.Nodes.Count)
         TestHost.Answer(Of frmColorDialog)(Sub(f)
                                                f.ColorPicker1.Color = Color.Orange
@@ -166,10 +171,7 @@ Public Class EditTests
 
         Dim first = Place("Webserver", 60)
         Dim second = Place("Oracle", 100)
-        ClickOn(first)
-        TestHost.Shift(True)
-        ClickOn(second)
-        TestHost.Shift(False)
+        SelectBoth(first, second)
         Dim small As New Font(FontFamily.GenericSansSerif, 6)
         TestHost.Answer(Of Form)(Sub(f)
                                      ctl.FontDialog1.Font = small
@@ -214,10 +216,7 @@ Public Class EditTests
         Dim small = Place("Webserver", 20, 20)
         Dim big = Place("Oracle", 60, 40)
         big.Bounds = New RectangleF(60, 40, 40, 30)
-        ClickOn(small)
-        TestHost.Shift(True)
-        ClickOn(big)
-        TestHost.Shift(False)
+        SelectBoth(small, big)
         ctl.RechtsToolStripMenuItem.PerformClick()
         Assert.Equal(100, small.Bounds.Right, 0)
         Assert.Equal(100, big.Bounds.Right, 0)
