@@ -85,6 +85,21 @@ Public Class DatabaseTests
             Assert.Equal("Shop", loaded.Appl.Rows(0)("Applikation"))
             Assert.Equal("Host A", loaded.Virt.Rows(0)("Description"))
             Assert.Equal("Datei", loaded.SST.Rows(0)("SSTType"))
+
+            ' The loaded object's dialog opens on a double-click; its changes are saved.
+            TestHost.Answer(Of frmDescription)(Sub(f)
+                                                    Assert.Equal("Kundendaten", f.txtDescription.Text)
+                                                    Assert.Equal(1, f.c1appl.RowCount - 1)
+                                                    f.txtName.Text = "Kunden-DB"
+                                                    CType(f.c1appl.DataSource, DataTable).Rows.Add(Nothing, "Kasse", "Filialen")
+                                                    f.btnOK.PerformClick()
+                                                End Sub)
+            TestHost.Click(ctl, 35, 35, 2)
+            Assert.Equal("Kunden-DB", CType(ctl.Diagram1.Nodes(0), ShapeNode).Text)
+            Assert.Equal("Kunden-DB", loaded.Name)
+            Assert.Equal(2, loaded.Appl.Rows.Count)
+            ctl.ToolStripButton1.PerformClick()
+            Assert.Equal(New Object() {"Kasse", "Shop"}, TestHost.Query("select applikation from ApplikationArchitekturObjectappl where guid = @p0 order by applikation", tag.Guid).Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray())
         Finally
             TestHost.Close(ctl)
         End Try

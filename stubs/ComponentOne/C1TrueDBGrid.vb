@@ -10,6 +10,17 @@ Namespace C1.Win.C1TrueDBGrid
             AllowUserToDeleteRows = True
             AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
         End Sub
+
+        ''' <summary>A DataMember that names the bound DataTable itself binds the grid to that table.</summary>
+        Public Shadows Property DataMember As String
+            Get
+                Return MyBase.DataMember
+            End Get
+            Set(value As String)
+                Dim table = TryCast(DataSource, DataTable)
+                MyBase.DataMember = If(table IsNot Nothing AndAlso table.TableName = value, "", value)
+            End Set
+        End Property
     End Class
 
 End Namespace
