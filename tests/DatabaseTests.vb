@@ -86,18 +86,27 @@ Public Class DatabaseTests
             Assert.Equal("Host A", loaded.Virt.Rows(0)("Description"))
             Assert.Equal("Datei", loaded.SST.Rows(0)("SSTType"))
 
-            ' The loaded object's dialog opens on a double-click; its changes are saved.
+            ' The loaded object's dialog opens on a double-click; a row typed into the grid's new row
+            ' and the new name are saved.
+            Dim shown As String = Nothing
             TestHost.Answer(Of frmDescription)(Sub(f)
-                                                    Assert.Equal("Kundendaten", f.txtDescription.Text)
-                                                    Assert.Equal(1, f.c1appl.RowCount - 1)
+                                                    shown = f.txtDescription.Text & f.c1appl(1, 0).Value
                                                     f.txtName.Text = "Kunden-DB"
-                                                    CType(f.c1appl.DataSource, DataTable).Rows.Add(Nothing, "Kasse", "Filialen")
+                                                    f.TabControl1.SelectedTab = f.TabPage2
+                                                    Dim grid = f.c1appl, cell = grid.GetCellDisplayRectangle(1, grid.NewRowIndex, False)
+                                                    TestHost.Raise(grid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, cell.X + 5, cell.Y + 5, 0))
+                                                    grid.BeginEdit(True)
+                                                    grid.EditingControl.Text = "Kasse"
+                                                    grid.CurrentCell = grid(2, grid.CurrentCell.RowIndex)
+                                                    grid.BeginEdit(True)
+                                                    grid.EditingControl.Text = "Filialen"
                                                     f.btnOK.PerformClick()
                                                 End Sub)
             TestHost.Click(ctl, 35, 35, 2)
+            Assert.Equal("KundendatenShop", shown)
             Assert.Equal("Kunden-DB", CType(ctl.Diagram1.Nodes(0), ShapeNode).Text)
             Assert.Equal("Kunden-DB", loaded.Name)
-            Assert.Equal(2, loaded.Appl.Rows.Count)
+            Assert.Equal("Kasse Filialen", String.Join(" ", loaded.Appl.Rows(1).ItemArray.Skip(1)))
             ctl.ToolStripButton1.PerformClick()
             Assert.Equal(New Object() {"Kasse", "Shop"}, TestHost.Query("select applikation from ApplikationArchitekturObjectappl where guid = @p0 order by applikation", tag.Guid).Rows.Cast(Of DataRow).Select(Function(r) r(0)).ToArray())
         Finally
