@@ -56,6 +56,7 @@ Partial Public Class DiagramControl
             e.Graphics.FillRectangle(backBrush, e.Bounds)
             backBrush.Dispose()
         End If
+        e.Graphics.DrawString(lb.Items(e.Index).ToString(), lb.Font, textBrush, trect, sf)
         textBrush.Dispose()
         framePen.Dispose()
         selBrush.Dispose()
@@ -319,7 +320,7 @@ Partial Public Class DiagramControl
         Try
             If (My.Computer.Keyboard.ShiftKeyDown) Then
                 Dim n As ShapeNode = CType(e.Node, ShapeNode)
-                e.Node.EnabledHandles = CType(e.Node.EnabledHandles + AdjustmentHandles.Rotate, MindFusion.Diagramming.AdjustmentHandles)
+                e.Node.EnabledHandles = CType(e.Node.EnabledHandles Or AdjustmentHandles.Rotate, MindFusion.Diagramming.AdjustmentHandles)
                 n.RotateText = True
                 Diagram1.Selection.Nodes.Add(e.Node)
             Else
@@ -389,9 +390,10 @@ Partial Public Class DiagramControl
             Select Case NodeType
                 Case 0 To 2
                     obColorbox = New frmColorDialog(TmpNode, NodeType, Diagram1)
-                    obColorbox.Top = DiagramView1.DocToClient(New Point(CInt(e.MousePosition.X), CInt(e.MousePosition.Y))).X
-                    obColorbox.Left = DiagramView1.DocToClient(New Point(CInt(e.MousePosition.X), CInt(e.MousePosition.Y))).Y
+                    obColorbox.Top = DiagramView1.DocToClient(New Point(CInt(e.MousePosition.X), CInt(e.MousePosition.Y))).Y
+                    obColorbox.Left = DiagramView1.DocToClient(New Point(CInt(e.MousePosition.X), CInt(e.MousePosition.Y))).X
                     obColorbox.ShowDialog()
+                    obColorbox.Dispose()
 
                 Case 3
                     tagda = CType(TmpNode.tag, ShapeTagData)
@@ -463,6 +465,7 @@ Partial Public Class DiagramControl
                 Case 0 To 2
                     obColorbox = New frmColorDialog(TmpNode, NodeType, Diagram1)
                     obColorbox.ShowDialog()
+                    obColorbox.Dispose()
                 Case 3
                     tagda = CType(TmpNode.tag, ShapeTagData)
                     TmpNode.text = tagda.Edit_Attributes()
@@ -510,6 +513,7 @@ Partial Public Class DiagramControl
         aus = TempFilePath & "Architekturfile.jpg"
 
         xi.Save(aus, System.Drawing.Imaging.ImageFormat.Jpeg)
+        xi.Dispose()
         ' The JPEG must be written before Save_ImageFile reads it back from the same path.
         Save_Data()
         Save_ImageFile(ApplikationNr, TempFilePath & "Architekturfile.jpg")
@@ -546,8 +550,8 @@ Partial Public Class DiagramControl
             If Diagram1.Nodes(w).ToString.IndexOf("ShapeNode") > 0 Then
                 upd = False
                 Try
-                    ' A node without ShapeTagData throws here and is skipped by the empty catch.
-                    ' The other nodes are still saved.
+                    ' A node without ShapeTagData throws here and is skipped by the catch; the
+                    ' error of a node with data is shown. The other nodes are still saved.
                     ta = CType(Diagram1.Nodes(w).Tag, ShapeTagData)
                     p = CType(Diagram1.Nodes(w), MindFusion.Diagramming.ShapeNode)
                     aNewRow = ds.Tables(0).NewRow()
@@ -569,6 +573,7 @@ Partial Public Class DiagramControl
                     save_Virt(ta.Virt, ta.Guid)
                     save_SST(ta.SST, ta.Guid)
                 Catch ex As Exception
+                    If TypeOf Diagram1.Nodes(w).Tag Is ShapeTagData Then MsgBox(ex.Message)
                 End Try
 
 

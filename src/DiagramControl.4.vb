@@ -318,6 +318,7 @@ Partial Public Class DiagramControl
             ' Errors from the database step end here, and the caller gets False after the
             ' message.
             MsgBox(ex.Message)
+            sc.Close()
             Return False
         End Try
         fst = Nothing
@@ -326,6 +327,7 @@ Partial Public Class DiagramControl
         sda = Nothing
         sc.Close()
         sc = Nothing
+        Return True
     End Function
     Public Function Save_Architekturfile(ByVal Applikationnr As Integer, ByVal iFilename As String)
         Dim vFilename As String
@@ -383,6 +385,7 @@ Partial Public Class DiagramControl
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
+            sc.Close()
             Return False
         End Try
         fst = Nothing
@@ -391,6 +394,7 @@ Partial Public Class DiagramControl
         sda = Nothing
         sc.Close()
         sc = Nothing
+        Return True
     End Function
     Public Function Get_Architekturfile(ByVal Applikationnr As String, Optional ByVal fname As String = "") As String
         Dim sc As New SqlConnection
@@ -440,6 +444,7 @@ Partial Public Class DiagramControl
             Datei.Close()
             Datei = Nothing
         Catch ex As Exception
+            sc.Close()
             Get_Architekturfile = ""
             Exit Function
         End Try
@@ -462,7 +467,7 @@ Partial Public Class DiagramControl
     Private Sub ToolStripButton4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton4.Click
         Me.SaveFileDialog1.DefaultExt.Insert(0, "*.png")
         Me.SaveFileDialog1.Filter = "BMP-Dateien|*.BMP|JPG-Dateien|*.JPG|PNG-Dateien|*.PNG"
-        Me.SaveFileDialog1.ShowDialog()
+        If Me.SaveFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
         ' Modifizierte Routine nach DI.HACK
         ' Basis: Translate Visio Shapes into DIUM.vb 2005.08.09
         Dim img As System.Drawing.Image
@@ -482,6 +487,7 @@ Partial Public Class DiagramControl
             If myStr.Contains(".JPG") Then img.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
             If myStr.Contains(".PNG") Then img.Save(SaveFileDialog1.FileName, System.Drawing.Imaging.ImageFormat.Png)
         End If
+        img.Dispose()
     End Sub
 
     Private Sub ToolStripComboBox1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged

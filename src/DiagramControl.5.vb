@@ -31,8 +31,7 @@ Partial Public Class DiagramControl
 
     ''' <summary>
     ''' With fewer than two selected nodes only TmpNode is edited according to NodeType; otherwise
-    ''' every selected node gets the font. The dialog result is not checked, so Cancel writes back
-    ''' whatever Font and Color the dialog holds.
+    ''' every selected node gets the font, unless the dialog is cancelled.
     ''' </summary>
     Private Sub ToolStripButton13_Click(ByVal sender As System.Object, _
      ByVal e As System.EventArgs) Handles ToolStripButton13.Click
@@ -43,8 +42,7 @@ Partial Public Class DiagramControl
                     n = TmpNode
                     FontDialog1.Font = n.Font
                     FontDialog1.Color = n.TextColor
-                    ' ShowColor stays set on the shared dialog between calls; case 3 clears it and
-                    ' case 2 leaves it as the previous call set it.
+                    ' ShowColor stays set on the shared dialog between calls, so each case sets it.
                     FontDialog1.ShowColor = True
                     FontDialog1.ShowDialog()
                     n.Font = FontDialog1.Font
@@ -63,6 +61,7 @@ Partial Public Class DiagramControl
                     node = TmpNode
                     FontDialog1.Font = node.Font
                     FontDialog1.Color = node.TextColor
+                    FontDialog1.ShowColor = True
                     FontDialog1.ShowDialog()
                     node.Font = FontDialog1.Font
                     node.TextColor = FontDialog1.Color
@@ -78,7 +77,7 @@ Partial Public Class DiagramControl
 
             End Select
         Else
-            FontDialog1.ShowDialog()
+            If FontDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
             ' Nodes without Font or TextColor throw and are skipped; Font is assigned first, so it
             ' sticks even when TextColor fails.
             For Each s As Object In Diagram1.Selection.Nodes
@@ -215,6 +214,7 @@ Partial Public Class DiagramControl
             ' copied to the rest.
             Dim frm As New frmColorDialog(TmpNode, 2, Diagram1)
             frm.ShowDialog()
+            frm.Dispose()
             If Diagram1.Selection.Nodes.Count > 1 Then
                 ' Typed as ShapeNode, so any other node kind in the selection throws and ends the
                 ' loop; nodes already handled keep the new look.
@@ -334,19 +334,19 @@ Partial Public Class DiagramControl
     Private Sub PasteToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PasteToolStripMenuItem.Click
         DiagramView1.PasteFromClipboard(0, 0)
         Dim pastedNode As ShapeNode
-        pastedNode = Diagram1.Selection.Nodes(0)
+        If Diagram1.Selection.Nodes.Count > 0 Then pastedNode = Diagram1.Selection.Nodes(0)
 
     End Sub
 
     ''' <summary>
-    ''' Switches to no-action mode like ToolStripButton18, but marks button 7 as checked.
+    ''' Switches to no-action mode like ToolStripButton18.
     ''' </summary>
     Private Sub ToolStripComboBox1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.Click
         ToolStripButton5.Checked = False
         ToolStripButton6.Checked = False
-        ToolStripButton7.Checked = True
+        ToolStripButton7.Checked = False
         ToolStripButton8.Checked = False
-        ToolStripButton18.Checked = False
+        ToolStripButton18.Checked = True
         DiagramView1.Behavior = Behavior.DoNothing
     End Sub
 

@@ -58,10 +58,10 @@ Public Class IconHelper
                         ndIconp0.ImageIndex = imglst.Images.Count - 1
                         ndIconp0.SelectedImageIndex = imglst.Images.Count - 1
                         ndIconp0.Tag = drIcon("Type")
-                        ' Remembers the key of the last top-level row with an icon; only its
-                        ' two-character keyed children match the branch below.
-                        pType = drIcon("Key")
                     End If
+                    ' Remembers the key of the last top-level row; only its two-character keyed
+                    ' children match the branch below.
+                    pType = drIcon("Key")
 
                 ElseIf drIcon("Type") = "" Then
 
@@ -95,7 +95,8 @@ Public Class IconHelper
                     ndIconp2 = ndIconp1.Nodes.Add(drIcon("Bezeichnung"))
                     If drIcon("Icon") <> "" Then
                         strIcon = ApplicationPath() & "Icons\" & drIcon("Icon")
-                        ' Here a failing bitmap only shows a message, and the loop goes on.
+                        ' Here a failing bitmap only shows a message, and the loop goes on with the
+                        ' next row, so that imglst2 gets no image for it either.
                         Try
                             bmpIcon = New Bitmap(IO.File.OpenRead(strIcon))
                             imglst.Images.Add(bmpIcon)
@@ -104,13 +105,14 @@ Public Class IconHelper
                             ndIconp2.Tag = drIcon("Type")
                         Catch ex As Exception
                             MsgBox(ex.Message)
+                            Continue For
                         End Try
                     End If
 
                 End If
 
                 ' Reads the same file through IconFile for imglst2, so imglst2 gets one entry per
-                ' row with an icon. CurrentIcon then refers to the last file read.
+                ' image of imglst. CurrentIcon then refers to the last file read.
                 If drIcon("Icon") <> "" Then
                     icfIconFile = New IconFile(strIcon)
                     Dim objIcon As IconImage = icfIconFile.Entries(0)

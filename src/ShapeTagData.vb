@@ -142,8 +142,10 @@ Public Class ShapeTagData
             Appl = frm.c1appl.DataSource
             Virt = frm.c1virt.DataSource
             SST = frm.C1SSt.DataSource
-            Return frm.txtName.Text
+            frm.Dispose()
+            Return Name
         Else
+            frm.Dispose()
             Return oldvalue
         End If
 

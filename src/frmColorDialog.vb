@@ -60,11 +60,11 @@ Public Class frmColorDialog
                     rbdouble.Checked = True
                 End If
                 ' The width round-trips as text. OK converts ComboBox2.Text back to a number for
-                ' the new pen, so the entry must be numeric.
+                ' the new pen; an entry that is not numeric keeps the width as it was.
                 ComboBox2.Text = Node.Pen.width
                 Dim tbrush As MindFusion.Drawing.SolidBrush = Node.Brush
                 ColorPicker4.Color = Node.pen.brush.color
-                ColorPicker1.Color = Node.Pen.Color
+                ColorPicker1.Color = tbrush.Color
                 ColorPicker2.Color = Node.Pen.Color
                 ColorPicker3.Color = Node.ShadowColor
                 cboxGradient.Checked = False
@@ -85,6 +85,7 @@ Public Class frmColorDialog
                 Try
                     Dim pen As MindFusion.Drawing.Pen = Node.pen
                     ComboBox2.Text = pen.width
+                    ColorPicker4.Color = pen.Color
 
                     Dim tbrush As MindFusion.Drawing.LinearGradientBrush = Node.Brush
                     Dim defaultcolors() As System.Drawing.Color
@@ -117,6 +118,7 @@ Public Class frmColorDialog
             Case 2
                 Dim pen As MindFusion.Drawing.Pen = CType(Node.pen, MindFusion.Drawing.Pen)
                 ComboBox2.Text = pen.width
+                ColorPicker4.Color = pen.Color
                 Try
                     Dim tbrush As MindFusion.Drawing.LinearGradientBrush = Node.Brush
                     Dim defaultcolors() As System.Drawing.Color
@@ -172,7 +174,7 @@ Public Class frmColorDialog
                 ' An angle of 2 degrees gives an almost horizontal blend. The brush is released in
                 ' Finally. A zero-sized rectangle makes the constructor throw, and the empty Catch
                 ' then leaves the preview unpainted.
-                lgbrush = New System.Drawing.Drawing2D.LinearGradientBrush(Me.ClientRectangle, ColorPicker1.Color, ColorPicker2.Color, 2, True)
+                lgbrush = New System.Drawing.Drawing2D.LinearGradientBrush(Panel1.ClientRectangle, ColorPicker1.Color, ColorPicker2.Color, 2, True)
                 e.Graphics.FillRectangle(lgbrush, Panel1.ClientRectangle)
             Catch
             Finally
@@ -198,10 +200,10 @@ Public Class frmColorDialog
                 Dim a As Object
                 For Each a In d.Selection.Links
                     ' The pen width is converted from ComboBox2.Text here. Text that cannot be
-                    ' converted raises an exception before any link is changed.
-                    a.Pen = New MindFusion.Drawing.Pen(New MindFusion.Drawing.SolidBrush(Me.ColorPicker4.Color), ComboBox2.Text)
+                    ' converted keeps the link's width.
+                    a.Pen = New MindFusion.Drawing.Pen(New MindFusion.Drawing.SolidBrush(Me.ColorPicker4.Color), If(IsNumeric(ComboBox2.Text), ComboBox2.Text, a.Pen.Width))
                     a.Brush = New MindFusion.Drawing.SolidBrush(Me.ColorPicker1.Color)
-                    a.HeadPen.Brush = Node.Brush
+                    a.HeadPen.Brush = a.Brush
                     If txtText.Enabled = True Then
                         a.Text = txtText.Text
                     End If
@@ -224,7 +226,7 @@ Public Class frmColorDialog
                 Next
             Case 1
                 ' Only Node is changed, not the rest of the selection.
-                Node.Pen = New MindFusion.Drawing.Pen(New MindFusion.Drawing.SolidBrush(Me.ColorPicker4.Color), ComboBox2.Text)
+                Node.Pen = New MindFusion.Drawing.Pen(New MindFusion.Drawing.SolidBrush(Me.ColorPicker4.Color), If(IsNumeric(ComboBox2.Text), ComboBox2.Text, Node.Pen.Width))
                 Dim tmp As New ContainerNode
                 If cboxGradient.Checked Then
                     ' A gradient angle of 30 here differs from the 2 used in the preview.
@@ -247,7 +249,7 @@ Public Class frmColorDialog
                 ' Every selected shape receives the same pen, brush and shadow, but only Node
                 ' receives the text.
                 For Each a In d.Selection.Nodes
-                    a.Pen = New Pen(New SolidBrush(Me.ColorPicker4.Color), ComboBox2.Text)
+                    a.Pen = New Pen(New SolidBrush(Me.ColorPicker4.Color), If(IsNumeric(ComboBox2.Text), ComboBox2.Text, a.Pen.Width))
                     If cboxGradient.Checked Then
                         a.Brush = New LinearGradientBrush(ColorPicker1.Color, ColorPicker2.Color, 30)
                     Else
@@ -260,7 +262,7 @@ Public Class frmColorDialog
                     Else
                         a.ShadowOffsetX = 0
                         a.ShadowOffsetY = 0
-                        Node.ShadowColor = System.Drawing.Color.Transparent
+                        a.ShadowColor = System.Drawing.Color.Transparent
                     End If
                 Next
                 If txtText.Enabled = True Then

@@ -206,7 +206,11 @@ Public Class DatabaseTests
             Dim target = ctl.Get_Architekturfile(ctl.ApplikationNr, ctl.TempFilePath & "out.bin")
             Assert.Equal(data, IO.File.ReadAllBytes(target))
             Assert.Equal(data.Length + 1, CType(TestHost.Query("select * from ApplikationArchitektur where applikationnr = @p0", ctl.ApplikationNr).Rows(0)(2), Byte()).Length)
+            ' An application without a row gives an empty path and hands its connection back: with a
+            ' pool of one connection, the next call still gets it.
+            ctl.ConnectionString &= ";Max Pool Size=1;Connect Timeout=3"
             Assert.Equal("", ctl.Get_Architekturfile(TestHost.NewApplicationNr()))
+            Assert.Equal(target, ctl.Get_Architekturfile(ctl.ApplikationNr, target))
 
             ' Check_Changes asks only when the diagram changed; Nein leaves the database alone.
             Place(ctl, "Oracle", 30)

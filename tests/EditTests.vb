@@ -103,11 +103,27 @@ Public Class EditTests
         Assert.Equal(Color.Green.ToArgb(), shape.Pen.Color.ToArgb())
         Assert.Equal(2, shape.Pen.Width)
         Assert.Equal("Hallo", shape.Text)
+        ' OK keeps the outline colour that the dialog was opened with, and a width that is no number
+        ' keeps the width.
+        Dim failure As Exception = Nothing
+        TestHost.Answer(Of frmColorDialog)(Sub(f)
+                                               f.ComboBox2.Text = "breit"
+                                               Try
+                                                   f.btnOK.PerformClick()
+                                               Catch ex As Exception
+                                                   failure = ex
+                                               End Try
+                                           End Sub)
+        ClickOn(shape, 2)
+        Assert.Null(failure)
+        Assert.Equal(Color.Green.ToArgb(), shape.Pen.Color.ToArgb())
+        Assert.Equal(2, shape.Pen.Width)
 
         Dim other = DrawShape(70, 20)
         Dim link = ctl.Diagram1.Factory.CreateDiagramLink(shape, other)
         TestHost.Click(ctl, 55, 27)
         Assert.Contains(link, ctl.Diagram1.Selection.Links)
+        link.Brush = New SolidBrush(Color.Orange)
         TestHost.Answer(Of frmColorDialog)(Sub(f)
                                                Assert.True(f.GrpLine.Visible)
                                                f.ColorPicker4.Color = Color.Blue
@@ -117,6 +133,7 @@ Public Class EditTests
                                            End Sub)
         ctl.EigenschaftenToolStripMenuItem.PerformClick()
         Assert.Equal(Color.Blue.ToArgb(), link.Pen.Color.ToArgb())
+        Assert.Equal(Color.Orange.ToArgb(), CType(link.Brush, SolidBrush).Color.ToArgb())
         Assert.Equal(link.HeadShape, link.BaseShape)
         Assert.Equal("liefert", link.Text)
 
@@ -180,6 +197,14 @@ Public Class EditTests
         ctl.SchriftartToolStripMenuItem.PerformClick()
         Assert.Equal(6, first.Font.Size)
         Assert.Equal(6, second.Font.Size)
+
+        ' Abbrechen leaves the selected objects as they were.
+        TestHost.Answer(Of Form)(Sub(f)
+                                     ctl.FontDialog1.Font = big
+                                     f.DialogResult = DialogResult.Cancel
+                                 End Sub)
+        ctl.ToolStripButton13.PerformClick()
+        Assert.Equal(6, first.Font.Size)
     End Sub
 
     <Fact>
@@ -260,6 +285,12 @@ Public Class EditTests
         ctl.EinfügenToolStripMenuItem.PerformClick()
         Assert.Equal(3, ctl.Diagram1.Nodes.Count)
 
+        ' Einfügen with no diagram objects on the clipboard adds nothing.
+        Clipboard.SetText("Text")
+        ctl.Diagram1.Selection.Clear()
+        ctl.PasteToolStripMenuItem.PerformClick()
+        Assert.Equal(3, ctl.Diagram1.Nodes.Count)
+
         ClickOn(node)
         TestHost.Key(ctl, Keys.Right)
         TestHost.Key(ctl, Keys.Down)
@@ -284,10 +315,16 @@ Public Class EditTests
         Dim node = Place("Webserver", 20)
         node.Brush = New SolidBrush(Color.Blue)
         Dim file = ctl.TempFilePath & "Export.png"
-        TestHost.Answer(Of Form)(Sub(f)
-                                     ctl.SaveFileDialog1.FileName = file
-                                     f.DialogResult = DialogResult.OK
-                                 End Sub)
+        ctl.SaveFileDialog1.FileName = file
+        TestHost.Answer(Of Form)(Sub(f) f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick())
+        ctl.ToolStripButton4.PerformClick()
+        Using image As New Bitmap(file)
+            Assert.Equal(Color.Blue.ToArgb(), image.GetPixel(CInt(25 * 96 / 25.4), CInt(40 * 96 / 25.4)).ToArgb())
+        End Using
+
+        ' Abbrechen writes no file, not even under the name chosen before.
+        node.Brush = New SolidBrush(Color.Red)
+        TestHost.Answer(Of Form)(Sub(f) f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Cancel").PerformClick())
         ctl.ToolStripButton4.PerformClick()
         Using image As New Bitmap(file)
             Assert.Equal(Color.Blue.ToArgb(), image.GetPixel(CInt(25 * 96 / 25.4), CInt(40 * 96 / 25.4)).ToArgb())
@@ -408,6 +445,7 @@ Public Class EditTests
         Assert.True(opening.Cancel)
         TestHost.Shift(False)
         Assert.Equal(2, ctl.Diagram1.Selection.Nodes.Count)
+        Assert.Equal(AdjustmentHandles.All, shape.EnabledHandles)
         opening.Cancel = False
         TestHost.Raise(ctl.ContextMenuStrip1, "OnOpening", opening)
         Assert.False(opening.Cancel)
