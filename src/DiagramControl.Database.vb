@@ -166,7 +166,7 @@ Partial Public Class DiagramControl
                             ' Tag in Diagrammtag ablegen
                             node.Tag = td
                             ' Und ganz wichtig! Shape neu setzen, Tag wird sonst nicht gespeichert!
-                            node.Shape = news()
+                            node.Shape = New_ObjectShape()
                             node.HyperLink = td.Guid
                             ' If several rows share a guid, the first row in the result wins.
                             Exit For
@@ -490,7 +490,7 @@ Partial Public Class DiagramControl
         img.Dispose()
     End Sub
 
-    Private Sub ToolStripComboBox1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
+    Private Sub ToolStripComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
         ' Refresh repaints the view with the new background at once.
         Me.Diagram1.BackgroundImage = icons.Load_Backgroundimage(ToolStripComboBox1.Text)
         Me.DiagramView1.Refresh()

@@ -210,7 +210,7 @@ Partial Public Class DiagramControl
     End Sub
 
 
-    Private Function news() As Shape
+    Private Function New_ObjectShape() As Shape
         ' A 100x100 outline square. The decoration rectangle from 5 to 95 across and 71 to 95 down
         ' draws a band at the bottom of the node.
         Dim shapeElems(3) As ElementTemplate
@@ -250,7 +250,7 @@ Partial Public Class DiagramControl
 
         Else
 
-            Dim raelpunkt As System.Drawing.PointF
+            Dim realpunkt As System.Drawing.PointF
             Dim posi As Point
 
             ' Screen coordinates go to view client coordinates, then to diagram document
@@ -272,16 +272,16 @@ Partial Public Class DiagramControl
             newNode.Text = ta.Name
             newNode.Tag = ta
             newNode.Shape.Id = ta.Guid
-            newNode.Shape = news()
+            newNode.Shape = New_ObjectShape()
             newNode.Brush = New MindFusion.Drawing.SolidBrush(Color.White)
             newNode.ShadowOffsetX = 0
             newNode.ShadowOffsetY = 0
             newNode.ShadowColor = Color.Transparent
             posi.X = e.X - (Left + Navigator.Width)
             posi.Y = e.Y - Top
-            raelpunkt = DiagramView1.ClientToDoc(posi)
+            realpunkt = DiagramView1.ClientToDoc(posi)
 
-            newNode.Move(raelpunkt.X, raelpunkt.Y)
+            newNode.Move(realpunkt.X, realpunkt.Y)
             ' This second Move runs last, so the node always ends at the converted drop point.
             newNode.Move(dropPoint.X, dropPoint.Y)
         End If
@@ -455,7 +455,7 @@ Partial Public Class DiagramControl
     ' 3 = ShapeNode mit Text
 
 
-    Private Sub EigenschaftenToolStripMeuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
+    Private Sub EigenschaftenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) _
         Handles EigenschaftenToolStripMenuItem.Click
 
         Dim obColorbox As frmColorDialog

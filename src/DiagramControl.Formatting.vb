@@ -247,7 +247,7 @@ Partial Public Class DiagramControl
         dat = node.Tag
         node.HyperLink = dat.Guid
         node.Text = dat.Name
-        node.Shape = news()
+        node.Shape = New_ObjectShape()
         node.Brush = New MindFusion.Drawing.SolidBrush(Color.White)
         node.ShadowOffsetX = 0
         node.ShadowOffsetY = 0
@@ -341,7 +341,7 @@ Partial Public Class DiagramControl
     ''' <summary>
     ''' Switches to no-action mode like ToolStripButton18.
     ''' </summary>
-    Private Sub ToolStripComboBox1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.Click
+    Private Sub ToolStripComboBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.Click
         ToolStripButton5.Checked = False
         ToolStripButton6.Checked = False
         ToolStripButton7.Checked = False

@@ -24,7 +24,7 @@ Public Class IconHelper
         Dim bmpIcon As Bitmap
         Dim ds As New DataSet
         Dim strIcon As String
-        Dim pType As Integer
+        Dim parentKey As Integer
         Dim ndIconp0 As New TreeNode
         Dim ndIconp1 As New TreeNode
         Dim ndIconp2 As New TreeNode
@@ -61,7 +61,7 @@ Public Class IconHelper
                     End If
                     ' Remembers the key of the last top-level row; only its two-character keyed
                     ' children match the branch below.
-                    pType = drIcon("Key")
+                    parentKey = drIcon("Key")
 
                 ElseIf drIcon("Type") = "" Then
 
@@ -76,7 +76,7 @@ Public Class IconHelper
                         ndIconp1.Tag = drIcon("Type")
                     End If
 
-                ElseIf drIcon("parentid") = pType And drIcon("key").ToString.Length = 2 Then
+                ElseIf drIcon("parentid") = parentKey And drIcon("key").ToString.Length = 2 Then
                     'einfügen der Subelemente
 
                     ndIconp1 = ndIconp0.Nodes.Add(drIcon("Bezeichnung"))

@@ -146,7 +146,7 @@ Public Class ShapeTagData
             Return Name
         Else
             frm.Dispose()
-            Return oldvalue
+            Return oldValue
         End If
 
     End Function
