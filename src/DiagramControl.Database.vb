@@ -34,7 +34,6 @@ Partial Public Class DiagramControl
             dr.Delete()
         Next
 
-        Dim b As Boolean = False
         For Each adr As DataRow In data.Rows
             Dim myRow As DataRow = ds.Tables(0).NewRow()
             myRow.Item("Guid") = guid
@@ -68,7 +67,6 @@ Partial Public Class DiagramControl
             dr.Delete()
         Next
 
-        Dim b As Boolean = False
         For Each adr As DataRow In data.Rows
             Dim myRow As DataRow = ds.Tables(0).NewRow()
             myRow.Item("Guid") = guid
@@ -102,7 +100,6 @@ Partial Public Class DiagramControl
             dr.Delete()
         Next
 
-        Dim b As Boolean = False
         For Each adr As DataRow In data.Rows
             Dim myRow As DataRow = ds.Tables(0).NewRow()
             myRow.Item("Guid") = guid
@@ -254,8 +251,6 @@ Partial Public Class DiagramControl
         sc = Nothing
     End Sub
     Public Function Save_ImageFile(ByVal Applikationnr As Integer, ByVal iFilename As String)
-        Dim vFilename As String
-        vFilename = iFilename
 
         Dim sc As New SqlConnection
         Dim sda As New SqlDataAdapter("select * from ApplikationArchitektur where applikationnr = " & Str(Applikationnr), sc)
@@ -264,7 +259,7 @@ Partial Public Class DiagramControl
 
         ' The file is read before the Try, so an unreadable file raises to the caller instead
         ' of showing the message box.
-        Dim fst As New FileStream(vFilename, FileMode.OpenOrCreate, FileAccess.Read)
+        Dim fst As New FileStream(iFilename, FileMode.OpenOrCreate, FileAccess.Read)
         ' A VB array declared with upper bound fst.Length has fst.Length + 1 elements, so the
         ' stored bytes end with one extra zero byte. Get_Architekturfile relies on this when
         ' it writes UBound bytes back.
@@ -330,15 +325,13 @@ Partial Public Class DiagramControl
         Return True
     End Function
     Public Function Save_Architekturfile(ByVal Applikationnr As Integer, ByVal iFilename As String)
-        Dim vFilename As String
-        vFilename = iFilename
 
         Dim sc As New SqlConnection
         Dim sda As New SqlDataAdapter("select * from ApplikationArchitektur where  applikationnr = " & Str(Applikationnr), sc)
         Dim scb As New SqlCommandBuilder(sda)
         Dim ds As New DataSet()
 
-        Dim fst As New FileStream(vFilename, FileMode.OpenOrCreate, FileAccess.Read)
+        Dim fst As New FileStream(iFilename, FileMode.OpenOrCreate, FileAccess.Read)
         Dim bytTemp(fst.Length) As Byte
         fst.Read(bytTemp, 0, CInt(fst.Length))
         fst.Close()
@@ -472,7 +465,6 @@ Partial Public Class DiagramControl
         ' Basis: Translate Visio Shapes into DIUM.vb 2005.08.09
         Dim img As System.Drawing.Image
         Dim ic_ht As Integer
-        Dim bounds As New System.Drawing.RectangleF(Me.DiagramView1.Top, Me.DiagramView1.Left, Me.Diagram1.BackgroundImage.Width, Me.Diagram1.BackgroundImage.Height)
         ' Width and height are divided by 3.79 and stored as integers. For example, a 1137 ×
         ' 758 background gives a 300 × 200 capture rectangle starting at 1,1. Without a
         ' background image this line throws.

@@ -256,7 +256,7 @@ Partial Public Class DiagramControl
             ' Screen coordinates go to view client coordinates, then to diagram document
             ' coordinates.
             Dim dropPointS As Point = DiagramView1.PointToClient(New System.Drawing.Point(e.X, e.Y))
-            Dim dropPoint As System.Drawing.PointF = DiagramView1.ClientToDoc(New System.Drawing.Point(dropPointS.X, dropPointS.Y))
+            Dim dropPoint As System.Drawing.PointF = DiagramView1.ClientToDoc(dropPointS)
             Dim newNode As ShapeNode = New ShapeNode(Diagram1)
             Diagram1.Nodes.Add(newNode)
             ' Needs a selected tree node. Its SelectedImageIndex picks the node image from
@@ -264,13 +264,12 @@ Partial Public Class DiagramControl
             newNode.Image = ImageList2.Images(TreeObjekte.SelectedNode.SelectedImageIndex)
             newNode.ImageAlign = MindFusion.Drawing.ImageAlign.TopCenter
 
-            newNode.Tag = New ShapeTagData(TreeObjekte.SelectedNode.Text)
-            Dim ta As ShapeTagData = CType(newNode.Tag, ShapeTagData)
+            Dim ta As New ShapeTagData(TreeObjekte.SelectedNode.Text)
+            newNode.Tag = ta
             ' The tag's Guid is reused as the node's hyperlink. Save_Data writes it as the
             ' object's key.
             newNode.HyperLink = ta.Guid
             newNode.Text = ta.Name
-            newNode.Tag = ta
             newNode.Shape.Id = ta.Guid
             newNode.Shape = New_ObjectShape()
             newNode.Brush = New MindFusion.Drawing.SolidBrush(Color.White)
@@ -320,7 +319,7 @@ Partial Public Class DiagramControl
         Try
             If (My.Computer.Keyboard.ShiftKeyDown) Then
                 Dim n As ShapeNode = CType(e.Node, ShapeNode)
-                e.Node.EnabledHandles = CType(e.Node.EnabledHandles Or AdjustmentHandles.Rotate, MindFusion.Diagramming.AdjustmentHandles)
+                e.Node.EnabledHandles = e.Node.EnabledHandles Or AdjustmentHandles.Rotate
                 n.RotateText = True
                 Diagram1.Selection.Nodes.Add(e.Node)
             Else
@@ -415,7 +414,7 @@ Partial Public Class DiagramControl
             TmpNode = e.Node
             NodeType = 1
             ' Not Rotate turns on every adjustment handle except rotation.
-            e.Node.EnabledHandles = CType(Not (AdjustmentHandles.Rotate), MindFusion.Diagramming.AdjustmentHandles)
+            e.Node.EnabledHandles = Not AdjustmentHandles.Rotate
         End If
 
         If e.Node.ToString.IndexOf("ShapeNode") > 0 Then
@@ -503,7 +502,6 @@ Partial Public Class DiagramControl
         Save_Architekturfile(ApplikationNr, TempFilePath & "Architekturfile.xml")
 
         ' Bild speichern
-        Dim zr As New System.Drawing.RectangleF(DiagramView1.Top, DiagramView1.Left, Diagram1.BackgroundImage.Width, Diagram1.BackgroundImage.Height)
         ' Scales the background size down by 3.79. For example, a width of 3790 gives a 1000 px
         ' wide image.
         Dim rW As Integer = CInt(Diagram1.BackgroundImage.Width / 3.79)
@@ -532,9 +530,7 @@ Partial Public Class DiagramControl
         Dim ds As New DataSet
         Dim aNewRow As DataRow
 
-        Dim p As MindFusion.Diagramming.ShapeNode
         Dim ta As ShapeTagData
-        Dim upd As Boolean
         connection.ConnectionString = ConnectionString
 
         connection.Open()
@@ -545,15 +541,12 @@ Partial Public Class DiagramControl
         For Each aNewRow In ds.Tables(0).Rows
             aNewRow.Delete()
         Next
-        upd = False
         For w As Integer = 0 To Diagram1.Nodes.Count - 1
             If Diagram1.Nodes(w).ToString.IndexOf("ShapeNode") > 0 Then
-                upd = False
                 Try
                     ' A node without ShapeTagData throws here and is skipped by the catch; the
                     ' error of a node with data is shown. The other nodes are still saved.
                     ta = CType(Diagram1.Nodes(w).Tag, ShapeTagData)
-                    p = CType(Diagram1.Nodes(w), MindFusion.Diagramming.ShapeNode)
                     aNewRow = ds.Tables(0).NewRow()
                     aNewRow("Applikationnr") = ApplikationNr
                     aNewRow("Guid") = ta.Guid
@@ -603,7 +596,6 @@ Partial Public Class DiagramControl
         Dim ds As New DataSet
         Dim aNewRow As DataRow
         Dim aTempRow As DataRow
-        Dim upd As Boolean
 
         connection.ConnectionString = ConnectionString
         connection.Open()
@@ -614,8 +606,6 @@ Partial Public Class DiagramControl
         For Each aNewRow In ds.Tables(0).Rows
             aNewRow.Delete()
         Next
-
-        upd = False
 
         For Each aTempRow In data.Rows
             aNewRow = ds.Tables(0).NewRow()

@@ -233,18 +233,16 @@ Partial Public Class DiagramControl
     End Sub
 
     Private Sub ToolStripButton17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton17.Click
-        Dim pointscreen As New Point(selectPoint.X, selectPoint.Y)
-        Dim pointcontrol As Point = DiagramView1.PointToClient(pointscreen)
-        Dim pointdoc As PointF = DiagramView1.ClientToDoc(New Point(pointcontrol.X, pointcontrol.Y))
+        Dim pointcontrol As Point = DiagramView1.PointToClient(selectPoint)
+        Dim pointdoc As PointF = DiagramView1.ClientToDoc(pointcontrol)
         Dim node As New ShapeNode(Diagram1)
         Diagram1.Nodes.Add(node)
         ' GetData returns Nothing when the clipboard holds no bitmap, leaving the node without an
         ' image.
         node.Image = Clipboard.GetData(DataFormats.Bitmap)
         node.ImageAlign = ImageAlign.TopCenter
-        node.Tag = New ShapeTagData("Pasted Object")
-        Dim dat As ShapeTagData
-        dat = node.Tag
+        Dim dat As New ShapeTagData("Pasted Object")
+        node.Tag = dat
         node.HyperLink = dat.Guid
         node.Text = dat.Name
         node.Shape = New_ObjectShape()
@@ -258,9 +256,6 @@ Partial Public Class DiagramControl
         Dim docPoint = DiagramView1.ClientToDoc(p)
         ' Always placed at document position 10,10, whatever selectPoint holds.
         node.Move(10, 10)
-
-
-        Dim ColorValue As Color
     End Sub
 
     ''' <summary>
@@ -333,9 +328,6 @@ Partial Public Class DiagramControl
 
     Private Sub PasteToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PasteToolStripMenuItem.Click
         DiagramView1.PasteFromClipboard(0, 0)
-        Dim pastedNode As ShapeNode
-        If Diagram1.Selection.Nodes.Count > 0 Then pastedNode = Diagram1.Selection.Nodes(0)
-
     End Sub
 
     ''' <summary>

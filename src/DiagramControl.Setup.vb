@@ -126,10 +126,6 @@ Partial Public Class DiagramControl
         InitializeComponent()
 
         Diagram1.Dirty = False
-        Try
-
-        Catch ex As Exception
-        End Try
 
     End Sub
 
@@ -171,10 +167,6 @@ Partial Public Class DiagramControl
         ' Outside the try, so EndUpdate always pairs with BeginUpdate.
         TreeObjekte.EndUpdate()
 
-        Try
-        Catch ex As Exception
-
-        End Try
         ' Any diagram shown before is discarded here.
         Diagram1.Nodes.Clear()
         Diagram1.Links.Clear()

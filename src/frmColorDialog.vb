@@ -33,13 +33,13 @@ Public Class frmColorDialog
         ' With more than one item selected, the single text box cannot show each item's text, so
         ' it is disabled. OK then leaves the texts unchanged.
         If NodeType = 2 Then
-            If d.Selection.Nodes.Count > 0 And d.Selection.Nodes.Count > 1 Then
+            If d.Selection.Nodes.Count > 1 Then
                 txtText.Enabled = False
             Else
                 txtText.Enabled = True
             End If
         Else
-            If NodeType = 0 And d.Selection.Links.Count > 0 And d.Selection.Links.Count > 1 Then
+            If NodeType = 0 And d.Selection.Links.Count > 1 Then
                 txtText.Enabled = False
             Else
                 txtText.Enabled = True
@@ -116,7 +116,7 @@ Public Class frmColorDialog
                 txtText.Text = Node.caption
 
             Case 2
-                Dim pen As MindFusion.Drawing.Pen = CType(Node.pen, MindFusion.Drawing.Pen)
+                Dim pen As MindFusion.Drawing.Pen = Node.pen
                 ComboBox2.Text = pen.width
                 ColorPicker4.Color = pen.Color
                 Try
@@ -227,7 +227,6 @@ Public Class frmColorDialog
             Case 1
                 ' Only Node is changed, not the rest of the selection.
                 Node.Pen = New MindFusion.Drawing.Pen(New MindFusion.Drawing.SolidBrush(Me.ColorPicker4.Color), If(IsNumeric(ComboBox2.Text), ComboBox2.Text, Node.Pen.Width))
-                Dim tmp As New ContainerNode
                 If cboxGradient.Checked Then
                     ' A gradient angle of 30 here differs from the 2 used in the preview.
                     Node.Brush = New MindFusion.Drawing.LinearGradientBrush(ColorPicker1.Color, ColorPicker2.Color, 30)
