@@ -1,4 +1,4 @@
-''' <summary>Jobs 2, 4, 5, 23 and 24: loading, saving and switching pages against the database.</summary>
+''' <summary>Loading, saving and switching pages against the database.</summary>
 Public Class DatabaseTests
 
     Private Function Place(ByVal ctl As DiagramControl.DiagramControl, ByVal text As String, ByVal x As Single) As ShapeNode

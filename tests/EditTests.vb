@@ -1,6 +1,6 @@
 Imports MindFusion.Drawing
 
-''' <summary>Jobs 3 and 6 to 22: editing the diagram in the control's view, as a user does.</summary>
+''' <summary>Editing the diagram in the control's view, as a user does.</summary>
 Public Class EditTests
     Implements IDisposable
 
