@@ -295,17 +295,17 @@ Partial Public Class DiagramControl
                 sda.Update(ds, "RptFile")
             Else
                 ' ÄNDERN -> Mit Applikation
-                Dim mydaRow As DataRow = ds.Tables(0).Rows(0)
+                Dim mydataRow As DataRow = ds.Tables(0).Rows(0)
                 Select Case ImageNo
                     Case 1
                         ' Für Objekte
-                        mydaRow(2) = bytTemp
+                        mydataRow(2) = bytTemp
                     Case 2
-                        mydaRow(4) = bytTemp
+                        mydataRow(4) = bytTemp
                     Case 3
-                        mydaRow(6) = bytTemp
+                        mydataRow(6) = bytTemp
                     Case 4
-                        mydaRow(8) = bytTemp
+                        mydataRow(8) = bytTemp
                 End Select
                 sda.Update(ds, "RptFile")
             End If
@@ -362,17 +362,17 @@ Partial Public Class DiagramControl
                 sda.Update(ds, "RptFile")
             Else
                 ' ÄNDERN -> Mit Applikation
-                Dim mydaRow As DataRow = ds.Tables(0).Rows(0)
+                Dim mydataRow As DataRow = ds.Tables(0).Rows(0)
                 Select Case ImageNo
                     Case 1
                         ' Für Objekte
-                        mydaRow(1) = bytTemp
+                        mydataRow(1) = bytTemp
                     Case 2
-                        mydaRow(3) = bytTemp
+                        mydataRow(3) = bytTemp
                     Case 3
-                        mydaRow(5) = bytTemp
+                        mydataRow(5) = bytTemp
                     Case 4
-                        mydaRow(7) = bytTemp
+                        mydataRow(7) = bytTemp
                 End Select
                 sda.Update(ds, "RptFile")
             End If
